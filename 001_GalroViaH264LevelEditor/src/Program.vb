@@ -4,7 +4,7 @@ Imports System.Threading
 Friend NotInheritable Class Launcher
 
     <System.STAThread()> _
-    Private Shared Sub Main()
+    Public Shared Sub Main()
         Bootstrapper.Start()
     End Sub
 
@@ -28,7 +28,7 @@ Friend NotInheritable Class Bootstrapper
         ' threads don't raise this event.
         AddHandler Application.ThreadException, AddressOf DoUnhandledException
 
-        Dim objMainForm As New MainForm
+        Dim objMainForm As New frmMain
         Application.Run(objMainForm)
 
     End Sub

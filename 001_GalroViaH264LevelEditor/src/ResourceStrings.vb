@@ -20,7 +20,7 @@ Friend NotInheritable Class ResourceStrings
     Friend Shared Function GetResourceManager() As Global.System.Resources.ResourceManager
         ' The manager is created on first use and cached in the shared field for all later calls.
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("My.Resources.Resources", GetType(ResourceStrings).Assembly)
+            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("GalroVia.H264LevelEditor.Resources", GetType(ResourceStrings).Assembly)
             resourceMan = temp
         End If
         Return resourceMan

@@ -179,7 +179,7 @@ Partial Class frmMain
         Me.FileSelectorLabel1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.FileSelectorLabel1.DataBindings.Add(New System.Windows.Forms.Binding("Filename", My.MySettings.Default, "Filename", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
-        Me.FileSelectorLabel1.DialogTitle = "Please select a Level Editor file:"
+        Me.FileSelectorLabel1.SetDialogTitle("Please select a Level Editor file:")
         Me.FileSelectorLabel1.Filename = My.MySettings.Default.Filename
         Me.FileSelectorLabel1.Location = New System.Drawing.Point(6, 19)
         Me.FileSelectorLabel1.MaximumSize = New System.Drawing.Size(10000, 80)

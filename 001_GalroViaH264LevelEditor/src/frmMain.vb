@@ -23,7 +23,7 @@ Public Class frmMain
             End With
 
             ' Imposta il filtro del dialog
-            FileSelectorLabel1.DialogFilter = String.Format(My.Resources.DialogFilter, My.Resources.DialogFilterDescription)
+            FileSelectorLabel1.SetDialogFilter(String.Format(My.Resources.DialogFilter, My.Resources.DialogFilterDescription))
 
             ' Legge le ultime impostazioni
             With My.Settings
@@ -43,7 +43,7 @@ Public Class frmMain
         Catch ex As Exception
 
             ' Any failure while loading shows the error and then terminates the program.
-            MiscUtils.DisplayError(ex)
+            ErrorDialog.ShowException(ex)
 
             End
 
@@ -105,7 +105,7 @@ Public Class frmMain
         Catch ex As Exception
 
             ' Segnala l'errore
-            MiscUtils.DisplayError(ex)
+            ErrorDialog.ShowException(ex)
 
         End Try
 
@@ -181,7 +181,7 @@ Public Class frmMain
                 For k As Integer = 0 To readLength - 1
 
                     ' Se il valore non corrisponde a uno dei primi 2 realtivi ai primi livelli inutile continuare
-                    If Array.IndexOf(H264Constants.AVCLevelProfileBytes, readBuffer(k)) >= 0 Then
+                    If Array.IndexOf(AvcProfileTable._constraintBytes, readBuffer(k)) >= 0 Then
 
                         ' Controlla il valore del livello e profilo
                         For Each avcProfile As AVCProfilesEnum In [Enum].GetValues(GetType(AVCProfilesEnum))
@@ -189,7 +189,7 @@ Public Class frmMain
                             If avcProfile <> AVCProfilesEnum.Unknown Then
 
                                 ' E' un possibile profilo, controlla la sequenza
-                                profilesByte = H264Constants.GetAVCProfileBytes(avcProfile)
+                                For Each profilesByte In AvcProfileTable.GetProfileData(avcProfile)
 
                                 ' A profile match is the two bytes right after the candidate byte,
                                 ' and the level is the third. The scan returns the first such
@@ -210,7 +210,7 @@ Public Class frmMain
                                         ' The read starts at position 0, so k is also the absolute
                                         ' file position that the replace step later overwrites.
                                         levelOffset = k + 3
-                                        ' This leaves only the profile loop. The outer scan stops
+                                        ' This leaves only the pair loop. The outer scan stops
                                         ' on the levelOffset check below.
                                         Exit For
                                     Else
@@ -221,6 +221,8 @@ Public Class frmMain
                                     End If
 
                                 End If
+
+                                Next
 
                             End If
 
@@ -255,7 +257,7 @@ Public Class frmMain
         Catch ex As Exception
 
             ' Segnala l'errore
-            MiscUtils.DisplayError(ex)
+            ErrorDialog.ShowException(ex)
 
         End Try
 
@@ -271,7 +273,7 @@ Public Class frmMain
         Else
 
             ' Preme il risultato
-            lblOriginalProfileLevel.Text = H264Constants.GetAVCProfileDisplay(originalProfile) + My.Resources.LevelFormatSeparator + H264Constants.GetAVCLevelDisplay(originalLevel)
+            lblOriginalProfileLevel.Text = AvcProfileTable.ProfileName(originalProfile) + My.Resources.LevelFormatSeparator + AvcProfileTable.LevelName(originalLevel)
 
         End If
 
@@ -358,7 +360,7 @@ Public Class frmMain
         Catch ex As Exception
 
             ' Segnala l'errore
-            MiscUtils.DisplayError(ex)
+            ErrorDialog.ShowException(ex)
             ' The error is both shown and logged, so the log keeps a record of failed writes.
             logger.AddError(ex.Message)
 
@@ -382,6 +384,13 @@ Public Class frmMain
                     )
 
     End Sub
+
+    ''' <summary>The program's title, on the message boxes and in the closing question.</summary>
+    Private ReadOnly Property DialogTitle() As String
+        Get
+            Return My.Application.Info.Title
+        End Get
+    End Property
 
     Private Function ShowMessageBox(ByVal message As String) As MsgBoxResult
 

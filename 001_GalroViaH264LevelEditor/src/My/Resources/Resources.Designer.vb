@@ -337,5 +337,132 @@ Namespace My.Resources
                 Return Resources.ResourceManager.GetString("Util_GetTitle_0__Version__1_3", resourceCulture)
             End Get
         End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property FormCaption() As String
+            Get
+                Return Resources.ResourceManager.GetString("FormCaption", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property DialogFilter() As String
+            Get
+                Return Resources.ResourceManager.GetString("DialogFilter", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property DialogFilterDescription() As String
+            Get
+                Return Resources.ResourceManager.GetString("DialogFilterDescription", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property GenericMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("GenericMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property MSDNSiteUrl() As String
+            Get
+                Return Resources.ResourceManager.GetString("MSDNSiteUrl", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property FileLoadedMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("FileLoadedMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property FileNotFoundMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("FileNotFoundMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property SpecifyAFileMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("SpecifyAFileMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property FileNotAvailableMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("FileNotAvailableMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property LoadLevelErrorMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("LoadLevelErrorMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property NaLevelCode() As String
+            Get
+                Return Resources.ResourceManager.GetString("NaLevelCode", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property LevelFormatSeparator() As String
+            Get
+                Return Resources.ResourceManager.GetString("LevelFormatSeparator", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property SpecifyNewLevel() As String
+            Get
+                Return Resources.ResourceManager.GetString("SpecifyNewLevel", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property NewLevelSameAsOriginalMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("NewLevelSameAsOriginalMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property ModifyFileQuestion() As String
+            Get
+                Return Resources.ResourceManager.GetString("ModifyFileQuestion", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property StatusInfoMessage() As String
+            Get
+                Return Resources.ResourceManager.GetString("StatusInfoMessage", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property GalroViaPaypalSite() As String
+            Get
+                Return Resources.ResourceManager.GetString("GalroViaPaypalSite", resourceCulture)
+            End Get
+        End Property
+        
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend ReadOnly Property paypal() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = Resources.ResourceManager.GetObject("paypal", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
     End Module
 End Namespace

@@ -1,4 +1,4 @@
-Partial Class FilePathBox
+Partial Class FileSelectorLabel
     Inherits System.Windows.Forms.UserControl
 
     'UserControl overrides dispose to clean up the component list.

@@ -3,7 +3,7 @@ Imports System.ComponentModel
 
 ''' <summary>User Control allowing us to choose the input file.</summary>
 ''' <remarks>Generates a <see cref="FilenameChanged"></see> event when the file name is changed.</remarks>
-Public NotInheritable Class FilePathBox
+Public NotInheritable Class FileSelectorLabel
     ''' <summary>
     ''' The defaults are set before InitializeComponent, and callers can override them after
     ''' construction.
