@@ -1,11 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class StartTests
-    Private Shared ReadOnly SettingsFile As String = Path.Combine(Path.GetDirectoryName(GetType(frmMain).Assembly.Location), "GalroVia.H264LevelEditor.config.his")
-
     <Fact>
     Public Sub StartShowsTitleAndLevelsAndNoWritesSettings()
-        File.Delete(SettingsFile)
+        File.Delete(FileSettingsProviderTests.SettingsFile)
         Dim ui As New EditorUi()
         Dim version As String = GetType(frmMain).Assembly.GetName().Version.ToString(3)
         Assert.Equal("GalroVia H264 Level Editor - Version " & version, ui.OnUi(Function() ui.Main.Text))
@@ -15,6 +13,6 @@ Public Class StartTests
         Assert.Equal("4.1", levels(11))
 
         ui.CloseWithNo()
-        Assert.Equal("; GalroVia H264 Level Editor settings", File.ReadAllLines(SettingsFile)(0))
+        Assert.Equal("; GalroVia H264 Level Editor settings", File.ReadAllLines(FileSettingsProviderTests.SettingsFile)(0))
     End Sub
 End Class

@@ -84,7 +84,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub FileSelectorLabel1_FileSelected(sender As Object, e As EventArgs)
+    Private Sub FileSelectorLabel1_FileSelected(sender As Object, e As EventArgs) Handles FileSelectorLabel1.FilenameChanged
 
         Try
 
@@ -112,7 +112,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub cmdClose_Click(sender As Object, e As EventArgs)
+    Private Sub cmdClose_Click(sender As Object, e As EventArgs) Handles cmdClose.Click
 
         ' Chiude la finestra
         Close()
@@ -178,7 +178,7 @@ Public Class frmMain
                 rf.Seek(0, SeekOrigin.Begin)
                 readLength = rf.Read(readBuffer, 0, maxReadLength)
 
-                For k As Integer = 0 To readLength - 1
+                For k As Integer = 0 To readLength - 1 - 3
 
                     ' Se il valore non corrisponde a uno dei primi 2 realtivi ai primi livelli inutile continuare
                     If Array.IndexOf(AvcProfileTable._constraintBytes, readBuffer(k)) >= 0 Then
@@ -286,7 +286,7 @@ Public Class frmMain
     End Sub
 
     ' Sostituisce tutti i codici target
-    Private Sub cmdReplace_Click(sender As Object, e As EventArgs)
+    Private Sub cmdReplace_Click(sender As Object, e As EventArgs) Handles cmdReplace.Click
 
         Try
 
@@ -368,7 +368,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
 
         ' Mostra il file di aiuto
         Dim x As Process = System.Diagnostics.Process.Start( _
@@ -377,7 +377,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub cmdDonate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdDonate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDonate.Click
 
         Dim x As Process = System.Diagnostics.Process.Start(
                     My.Resources.GalroViaPaypalSite
