@@ -1,6 +1,6 @@
 Imports System.IO
 
-Friend NotInheritable Class AvcLevelFile
+Public NotInheritable Class AvcLevelFile
   Private m_filePath As String = String.Empty, m_patchedFilePath As String = String.Empty
   Private m_fileSize As Long, m_expectedCisLength As Integer
   Private m_profile As AVCProfilesEnum = AVCProfilesEnum.Unknown, m_level As AVCLevelsEnum = AVCLevelsEnum.Unknown
@@ -169,7 +169,7 @@ Friend NotInheritable Class AvcLevelFile
       If lvl = AVCLevelsEnum.Unknown Then
         m_fileTracker.ErrorLog(My.Resources.bCisElementList_WritePatchedFile_You_should_specify_a_destination_level_different_from_Unknown_) : Return False
       ElseIf Me.m_level = lvl Then
-        m_fileTracker.WarnLog(My.Resources.bCisElementList_WritePatchedFile_Level_is_already_0_) : Return False
+        m_fileTracker.WarnLog(My.Resources.bCisElementList_WritePatchedFile_Level_is_already_0_, AvcProfileTable.LevelName(lvl)) : Return False
       End If
 
       ' This runs before the side file is written, so declining the prompt leaves no side file

@@ -10,7 +10,8 @@ Public NotInheritable Class CommandLineSettings
             m_ci = ci
             Dim args = Environment.GetCommandLineArgs
             Dim last = args.GetLength(0) - 1
-            For i = 0 To last
+            ' Index 0 is the program's own path.
+            For i = 1 To last
                 Dim item = args.GetValue(i).ToString
                 ' An argument that does not follow a key is ignored.
                 If Not IsKey(item) Then

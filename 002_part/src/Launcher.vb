@@ -19,6 +19,19 @@ Module Launcher
     Friend Settings As New CommandLineSettings(True)
     Friend Log As New Logger
 
+    ' Keys as CommandLineSettings(True) stores them: lower case, with their prefix.
+    Friend ReadOnly s_parmsHelpAbbrev As String() = {"-?", "-h", "-help", "/?"}
+    Friend Const s_parmLogFile As String = "-log"
+    Friend Const s_parmAction As String = "-action"
+    Friend Const s_parmFileSpec As String = "-file"
+    Friend Const s_parmCurrent As String = "-level"
+    Friend Const s_parmDefault As String = "-entries"
+    Friend Const s_parmResolution As String = "-scanmb"
+    Friend ReadOnly s_parmsHeader As String() = {s_parmLogFile, s_parmAction, s_parmFileSpec, s_parmCurrent, s_parmDefault, s_parmResolution}
+    ' Defaults: entries to change (1 to 10) and megabytes to scan (1 to 100).
+    Friend Const c_dfltLevel As String = "1"
+    Friend Const c_dfltResln As String = "10"
+
     <STAThread>
     Public Function Main() As Integer
         ' Log.Save runs on every exit path because RunAction returns instead of ending the
@@ -158,7 +171,7 @@ Module Launcher
         mbps *= 1024 * 1024
 
         'create editor
-        Dim editor As New LevelPatcher(Log)
+        Dim editor As New AvcLevelFile(Log)
         Log.LogOutput("Scanning {0} matched files", files.Length)
 
         Dim f As String
@@ -174,10 +187,10 @@ Module Launcher
 
             ' A file that already has a dump is restored from it before the scan; if the restore
             ' fails, the file is skipped.
-            If editor.DumpExists() Then
+            If editor.ExportExists() Then
                 Log.LogWarning("")
 
-                If Not editor.RestoreFromDump() Then
+                If Not editor.RestoreFromExport(False) Then
                     errors += 1
                     Continue For
                 End If
@@ -189,7 +202,7 @@ Module Launcher
                 Continue For
             End If
 
-            If Not editor.ApplyLevel(clv) Then
+            If Not editor.ChangeLevel(clv, False) Then
                 errors += 1
                 Continue For
             End If
@@ -197,8 +210,8 @@ Module Launcher
 
         Log.LogOutput("")
         Log.LogOutput("")
-        Log.LogOutput("{0} files succesfully completed", files.Length)
-        Log.LogOutput("{0} files had errors", files.Length - errors)
+        Log.LogOutput("{0} files succesfully completed", files.Length - errors)
+        Log.LogOutput("{0} files had errors", errors)
         Log.LogOutput("{0} total errors", errors)
 
         ' Any failed file makes the whole run return ChangeErrors.
@@ -249,7 +262,7 @@ Module Launcher
         End If
         mbps *= 1024 * 1024
 
-        Dim editor As New LevelPatcher(Log)
+        Dim editor As New AvcLevelFile(Log)
         Log.LogOutput("Scanning {0} matched files", files.Length)
 
         Dim f As String
@@ -263,8 +276,8 @@ Module Launcher
                 Continue For
             End If
 
-            If editor.DumpExists() Then
-                If Not editor.RestoreFromDump() Then
+            If editor.ExportExists() Then
+                If Not editor.RestoreFromExport(False) Then
                     errors += 1
                     Continue For
                 End If
@@ -276,8 +289,8 @@ Module Launcher
 
         Log.LogOutput("")
         Log.LogOutput("")
-        Log.LogOutput("{0} files succesfully completed", files.Length)
-        Log.LogOutput("{0} files had errors", files.Length - errors)
+        Log.LogOutput("{0} files succesfully completed", files.Length - errors)
+        Log.LogOutput("{0} files had errors", errors)
         Log.LogOutput("{0} total errors", errors)
 
 
