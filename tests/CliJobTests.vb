@@ -2,7 +2,6 @@
 Public Class CliJobTests
     Private Shared ReadOnly Tool As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GalroVia.H264LevelEditorCli.exe")
     Private ReadOnly folder As String = Directory.CreateDirectory(Path.Combine(TestFiles.Folder, Path.GetRandomFileName())).FullName
-    Private Shared ReadOnly High40 As Byte() = {&H67, &H64, &H0, &H28}
 
     Private Class Run
         Public ExitCode As Integer
@@ -38,7 +37,7 @@ Public Class CliJobTests
 
     <Fact>
     Public Sub ChangeKeepsTheOriginalBytesAndSetsTheLevelOfEveryMatchedFile()
-        Dim files As String() = {Video("a.mp4", High40), Video("b.mp4", High40)}
+        Dim files As String() = {Video("a.mp4", TestFiles.High40), Video("b.mp4", TestFiles.High40)}
         Dim result As Run = RunTool("-action change -file *.mp4 -level 4.1")
         Assert.Equal(0, result.ExitCode)
         Assert.Contains("2 files succesfully completed" & Environment.NewLine & "0 files had errors", result.Output)
@@ -52,7 +51,7 @@ Public Class CliJobTests
         Assert.Equal(51, IO.File.ReadAllBytes(files(0))(TestFiles.Lead + 3))
         Assert.Equal({"0x65|0x640028"}, IO.File.ReadAllLines(files(0) & "_patched"))
 
-        Video("c.mp4", High40)
+        Video("c.mp4", TestFiles.High40)
         result = RunTool("-action change -file c.mp4 -level 4.0")
         Assert.Equal(1, result.ExitCode)
         Assert.Contains("Level is already 4.0", result.Output)
@@ -61,7 +60,7 @@ Public Class CliJobTests
 
     <Fact>
     Public Sub RestorePutsTheBytesBackAndDropsTheSideFile()
-        Dim file As String = Video("a.mp4", High40)
+        Dim file As String = Video("a.mp4", TestFiles.High40)
         Dim original As Byte() = IO.File.ReadAllBytes(file)
         Assert.Equal(0, RunTool("-action change -file a.mp4 -level 3.1").ExitCode)
         Assert.Equal(0, RunTool("-action restore -file a.mp4 -level 3.1").ExitCode)
@@ -72,7 +71,7 @@ Public Class CliJobTests
 
     <Fact>
     Public Sub WrongCallsEndWithTheirExitCodes()
-        Video("a.mp4", High40)
+        Video("a.mp4", TestFiles.High40)
         Assert.Equal(20, RunTool("-action change -file a.mp4 -level 4.1 -colour red").ExitCode)
         Assert.Equal(10, RunTool("-file a.mp4 -level 4.1").ExitCode)
         Assert.Equal(10, RunTool("-action change -level 4.1").ExitCode)
@@ -87,7 +86,7 @@ Public Class CliJobTests
 
     <Fact>
     Public Sub TheLogFileHoldsWhatTheConsoleShowed()
-        Video("a.mp4", High40)
+        Video("a.mp4", TestFiles.High40)
         Dim result As Run = RunTool("-action change -file a.mp4 -level 4.2 -log run.log")
         Assert.Equal(0, result.ExitCode)
         Assert.Equal(result.Output, IO.File.ReadAllText(Path.Combine(folder, "run.log")))

@@ -1,9 +1,8 @@
 Public Class EditorJobTests
-    Private Shared ReadOnly High40 As Byte() = {&H67, &H64, &H0, &H28}
 
     <Fact>
     Public Sub ChoosingAFileShowsItsProfileAndLevel()
-        Dim file As String = TestFiles.Make("choose.mp4", High40)
+        Dim file As String = TestFiles.Make("choose.mp4", TestFiles.High40)
         Dim ui As New EditorUi()
         ui.Drop(file)
         Assert.Equal("High profile level 4.0", ui.Shown())
@@ -29,7 +28,7 @@ Public Class EditorJobTests
 
     <Fact>
     Public Sub ReplaceWritesOnlyTheLevelByte()
-        Dim file As String = TestFiles.Make("replace.mp4", High40)
+        Dim file As String = TestFiles.Make("replace.mp4", TestFiles.High40)
         Dim before As Byte() = IO.File.ReadAllBytes(file)
         Dim ui As New EditorUi()
         ui.Drop(file)
@@ -45,7 +44,7 @@ Public Class EditorJobTests
 
     <Fact>
     Public Sub ReplaceRefusesNoLevelTheSameLevelAndANo()
-        Dim file As String = TestFiles.Make("refuse.mp4", High40)
+        Dim file As String = TestFiles.Make("refuse.mp4", TestFiles.High40)
         Dim before As Byte() = IO.File.ReadAllBytes(file)
         Dim ui As New EditorUi()
         ui.Drop(file)
@@ -64,7 +63,7 @@ Public Class EditorJobTests
 
     <Fact>
     Public Sub CloseCancelStaysAndNoKeepsFileAndLevelForTheNextStart()
-        Dim file As String = TestFiles.Make("close.mp4", High40)
+        Dim file As String = TestFiles.Make("close.mp4", TestFiles.High40)
         Dim ui As New EditorUi()
         ui.Drop(file)
         ui.Run(Sub() ui.Main.cmbNewLevel.SelectedValue = AVCLevelsEnum.H31)
