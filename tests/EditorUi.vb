@@ -81,10 +81,13 @@ Friend NotInheritable Class EditorUi
         Return OnUi(Function() Main.lblOriginalProfileLevel.Text)
     End Function
 
-    ''' <summary>Clicks the control with the pointer, as a user does (xdotool, on the tests' display).</summary>
+    ''' <summary>
+    ''' Clicks the control with the pointer, as a user does (xdotool, on the tests' display), at its
+    ''' centre within its own X window: the X server places it, where Mono's screen position may lag.
+    ''' </summary>
     Public Sub Click(ByVal target As Control)
-        Dim center As Point = OnUi(Function() target.PointToScreen(New Point(target.Width \ 2, target.Height \ 2)))
-        Process.Start(New ProcessStartInfo("xdotool", String.Format("mousemove {0} {1} click 1", center.X, center.Y)) With {.UseShellExecute = False}).WaitForExit()
+        Dim move As String = OnUi(Function() String.Format("mousemove --window {0} {1} {2} click 1", target.Handle, target.Width \ 2, target.Height \ 2))
+        Process.Start(New ProcessStartInfo("xdotool", move) With {.UseShellExecute = False}).WaitForExit()
     End Sub
 
     Public Sub Run(ByVal stepToRun As Action)
