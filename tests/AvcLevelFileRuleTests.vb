@@ -56,6 +56,21 @@ Public Class AvcLevelFileRuleTests
     End Sub
 
     <Fact>
+    Public Sub ASecondChangeKeepsTheOriginalBytesAndARestoreBringsBackTheirLevel()
+        Dim file As AvcLevelFile = Scanned("twice.mp4", TestFiles.High40, 1)
+        Dim video As String = file.GetExportPath().Replace("_patched", "")
+        Dim original As Byte() = IO.File.ReadAllBytes(video)
+        Assert.True(file.Scan())
+        Assert.True(file.ChangeLevel(AVCLevelsEnum.H41, False))
+        Assert.True(file.ChangeLevel(AVCLevelsEnum.H51, False))
+        Assert.Equal({"0x65|0x640028"}, IO.File.ReadAllLines(file.GetExportPath()))
+        Assert.True(file.RestoreFromExport(False))
+        Assert.Equal(original, IO.File.ReadAllBytes(video))
+        Assert.Equal(AVCLevelsEnum.H40, file.GetDetectedLevel())
+        Assert.True(file.ChangeLevel(AVCLevelsEnum.H51, False))
+    End Sub
+
+    <Fact>
     Public Sub ASideFileWithABadLineLeavesTheVideoUntouched()
         Dim file As AvcLevelFile = Scanned("badside.mp4", {&H67, &H64, &H0, 31}, 1)
         Dim video As String = file.GetExportPath().Replace("_patched", "")

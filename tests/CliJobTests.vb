@@ -56,6 +56,11 @@ Public Class CliJobTests
         Assert.Equal(1, result.ExitCode)
         Assert.Contains("Level is already 4.0", result.Output)
         Assert.Contains("0 files succesfully completed" & Environment.NewLine & "1 files had errors", result.Output)
+
+        ' A file with no level found is an error, and gets no side file.
+        Video("d.mp4", {})
+        Assert.Equal(1, RunTool("-action change -file d.mp4 -level 4.1").ExitCode)
+        Assert.False(IO.File.Exists(Path.Combine(folder, "d.mp4_patched")))
     End Sub
 
     <Fact>

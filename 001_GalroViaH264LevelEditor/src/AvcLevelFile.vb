@@ -158,7 +158,7 @@ Public NotInheritable Class AvcLevelFile
   End Function
 
   Public Function ChangeLevel(ByVal lvl As AVCLevelsEnum, ByVal keepDT As Boolean) As Boolean
-    Dim vDT As DateTime, bytes() As Byte, fileStream As FileStream, keyValuePair As KeyValuePair(Of Long, Byte())
+    Dim vDT As DateTime, bytes() As Byte, fileStream As FileStream, keyValuePair As KeyValuePair(Of Long, Byte()), patched As New Dictionary(Of Long, Byte())
     Try
       If String.IsNullOrEmpty(Me.m_filePath) Then
         m_fileTracker.ErrorLog(My.Resources.bCisElementList_LoadCISList_File_path_not_specified_) : Return False
@@ -170,6 +170,9 @@ Public NotInheritable Class AvcLevelFile
         m_fileTracker.ErrorLog(My.Resources.bCisElementList_WritePatchedFile_You_should_specify_a_destination_level_different_from_Unknown_) : Return False
       ElseIf Me.m_level = lvl Then
         m_fileTracker.WarnLog(My.Resources.bCisElementList_WritePatchedFile_Level_is_already_0_, AvcProfileTable.LevelName(lvl)) : Return False
+      ElseIf Me.m_dicOffsets.Count = 0 Then
+        ' With no entry found, nothing would be patched and an empty side file would be written.
+        m_fileTracker.ErrorLog(My.Resources.bCisElementList_LoadCISList_No_byte_sequence_found_) : Return False
       End If
 
       ' This runs before the side file is written, so declining the prompt leaves no side file
@@ -178,12 +181,12 @@ Public NotInheritable Class AvcLevelFile
       If Not Me.WriteCISList() Then
         m_fileTracker.InfoLog(My.Resources.bCisElementList_WritePatchedFile_Unable_to_create_file__0__) : Return False
       End If
-      ' The arrays are changed in place only after the side file is written, so the side file
-      ' keeps the original bytes. From here on, the entries hold the new bytes, while m_level
-      ' changes only once every write has succeeded.
-      For Each bytes In Me.m_dicOffsets.Values
+      ' The new bytes go to copies, so the entries keep the original bytes for a later side file,
+      ' and m_level changes only once every write has succeeded.
+      For Each keyValuePair In Me.m_dicOffsets
         ' Every entry gets the first byte pair listed for the detected profile, including entries
         ' that matched another pair of that profile.
+        bytes = CType(keyValuePair.Value.Clone(), Byte()) : patched.Add(keyValuePair.Key, bytes)
         Array.Copy(AvcProfileTable.GetProfileData(Me.m_profile)(0), 0, bytes, 0, 2)
         bytes(2) = CByte(lvl)
       Next
@@ -192,7 +195,7 @@ Public NotInheritable Class AvcLevelFile
       vDT = IO.File.GetLastWriteTime(Me.m_filePath)
       fileStream = New FileStream(Me.m_filePath, FileMode.Open, FileAccess.Write, FileShare.None)
       Using fileStream
-        For Each keyValuePair In Me.m_dicOffsets
+        For Each keyValuePair In patched
           fileStream.Position = keyValuePair.Key : fileStream.Write(keyValuePair.Value, 0, keyValuePair.Value.Length)
         Next : fileStream.Close() : Me.m_level = lvl
       End Using
@@ -251,10 +254,13 @@ Public NotInheritable Class AvcLevelFile
         Next : fileStream.Close()
       End Using
       If keepTS Then IO.File.SetLastWriteTime(Me.m_filePath, vTZ)
+      ' Entries at the restored offsets take the restored bytes, and the detected level their level.
+      For Each keyValuePair In dic
+        If Me.m_dicOffsets.ContainsKey(keyValuePair.Key) AndAlso keyValuePair.Value.Length = 3 Then Me.m_dicOffsets(keyValuePair.Key) = keyValuePair.Value : Me.m_level = CType(keyValuePair.Value(2), AVCLevelsEnum)
+      Next
 
       m_fileTracker.InfoLog(My.Resources.bCisElementList_ApplyPatchedFile__patch_created_)
-      ' The side file is deleted only after every write succeeded. m_level and the entries are not
-      ' changed by a restore.
+      ' The side file is deleted only after every write succeeded.
       IO.File.Delete(Me.m_patchedFilePath)
       m_fileTracker.InfoLog(My.Resources.bCisElementList_ApplyPatchedFile__patch_deleted_)
       Return True

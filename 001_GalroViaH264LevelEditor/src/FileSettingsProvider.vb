@@ -25,30 +25,31 @@ Friend NotInheritable Class FileSettingsProvider
         Dim idx As Integer
         Dim strKey, strValue As String
 
-        Dim SrFile As New IO.StreamReader(SettingsFile)
+        Using SrFile As New IO.StreamReader(SettingsFile)
 
-        SrLine = SrFile.ReadLine
-
-        ' Entries are loaded only when the first line matches the header text. Any other file,
-        ' including a newly created empty one, gives all defaults.
-        If SrLine = ResourceStrings.GetTextResourceA() Then
             SrLine = SrFile.ReadLine
-            While SrLine IsNot Nothing
-                ' Blank lines and lines starting with ";" are skipped.
-                If Not String.IsNullOrEmpty(SrLine) AndAlso Not SrLine.StartsWith(";") Then
-                    ' The split is at the first "=", so values may contain "=" but keys cannot.
-                    idx = SrLine.IndexOf("=")
 
-                    strKey = SrLine.Substring(0, idx)
-                    ' For example, "Width=640=x" gives key "Width" and value "640=x".
-                    strValue = SrLine.Substring(idx + 1, SrLine.Length - idx - 1)
-
-                    SavedSettings.Add(strKey, strValue)
-                End If
+            ' Entries are loaded only when the first line matches the header text. Any other file,
+            ' including a newly created empty one, gives all defaults.
+            If SrLine = ResourceStrings.GetTextResourceA() Then
                 SrLine = SrFile.ReadLine
-            End While
-        End If
-        SrFile.Close()
+                While SrLine IsNot Nothing
+                    ' Blank lines, lines starting with ";" and lines with no "=" are skipped.
+                    If Not String.IsNullOrEmpty(SrLine) AndAlso Not SrLine.StartsWith(";") AndAlso SrLine.Contains("=") Then
+                        ' The split is at the first "=", so values may contain "=" but keys cannot.
+                        idx = SrLine.IndexOf("=")
+
+                        strKey = SrLine.Substring(0, idx)
+                        ' For example, "Width=640=x" gives key "Width" and value "640=x".
+                        strValue = SrLine.Substring(idx + 1, SrLine.Length - idx - 1)
+
+                        ' A repeated key keeps its last value.
+                        SavedSettings(strKey) = strValue
+                    End If
+                    SrLine = SrFile.ReadLine
+                End While
+            End If
+        End Using
     End Sub
 
 #Region "SettingsProvider"
@@ -88,7 +89,7 @@ Friend NotInheritable Class FileSettingsProvider
             Try
                 If propval.IsDirty Then
                     i += 1
-                    SavedSettings(propval.Name) = propval.SerializedValue.ToString
+                    SavedSettings(propval.Name) = Convert.ToString(propval.SerializedValue)
                 End If
             Catch ex As Exception
                 Throw New System.Configuration.ConfigurationErrorsException("Could not write settings.", ex)

@@ -23,6 +23,8 @@ Partial Friend NotInheritable Class TextPreviewForm
 
   Private Sub PrintButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PrintButton.Click
     Me.PrintDocument.DocumentName = My.Resources.Util_LoadFile_Util
+    ' Removed first, so a later click does not attach the handler once more.
+    RemoveHandler Me.PrintDocument.PrintPage, AddressOf PrintPage
     AddHandler Me.PrintDocument.PrintPage, AddressOf PrintPage
     Me.PrintPreview.Document.DocumentName = My.Resources.Util_LoadFile_Util
 
