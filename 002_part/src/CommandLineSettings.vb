@@ -29,12 +29,11 @@ Public NotInheritable Class CommandLineSettings
                     val = args.GetValue(i).ToString
                 End If
                 'Add it to dictionary
+                ' A repeated key keeps its last value.
                 If m_ci Then
-                    ' A repeated key makes Add throw; the catch below then shows a message box and
-                    ' drops the rest of the arguments.
-                    m_dict.Add(key.ToLower, val)
+                    m_dict(key.ToLower) = val
                 Else
-                    m_dict.Add(key, val)
+                    m_dict(key) = val
                 End If
             Next
         Catch ex As Exception

@@ -205,24 +205,32 @@ Friend NotInheritable Class LevelPatcher
                 Me._reporter.bf(LookupStrings.ci(79505156))
                 Return False
             End If
+            ' With no header found, nothing would be patched and an empty dump would be written.
+            If Me._patches.Count = 0 Then
+                Me._reporter.bg(LookupStrings.ci(79504477))
+                Return False
+            End If
             If Not ClearReadOnly() Then
                 Return False
             End If
-            ' The dump must be written before the patches below are changed in place, so it holds
-            ' the original bytes.
+            ' The dump is written from the patches, which keep the original bytes: the new bytes go
+            ' to copies.
             If Not WriteDump() Then
                 Me._reporter.be(LookupStrings.ci(79505246))
                 Return False
             End If
-            For Each patch As Byte() In Me._patches.Values
+            Dim patched As New Dictionary(Of Long, Byte())()
+            For Each entry As KeyValuePair(Of Long, Byte()) In Me._patches
                 ' The constraint bytes are replaced with the first constraint set of the detected
                 ' profile.
+                Dim patch As Byte() = CType(entry.Value.Clone(), Byte())
+                patched.Add(entry.Key, patch)
                 Array.Copy(AvcProfileData.GetConstraintSets(Me._profile)(0), 0, patch, 0, 2)
                 patch(2) = CByte(level)
             Next
             ' FileShare.None keeps other processes from opening the file during the write.
             Using fileStream As New FileStream(Me._filePath, FileMode.Open, FileAccess.Write, FileShare.None)
-                For Each current As KeyValuePair(Of Long, Byte()) In Me._patches
+                For Each current As KeyValuePair(Of Long, Byte()) In patched
                     fileStream.Position = current.Key
                     fileStream.Write(current.Value, 0, current.Value.Length)
                 Next
@@ -282,6 +290,14 @@ Friend NotInheritable Class LevelPatcher
                 Next
                 fileStream.Close()
             End Using
+            ' Patches at the restored offsets take the restored bytes, and the detected level their
+            ' level.
+            For Each current As KeyValuePair(Of Long, Byte()) In patches
+                If Me._patches.ContainsKey(current.Key) AndAlso current.Value.Length = 3 Then
+                    Me._patches(current.Key) = current.Value
+                    Me._level = CType(current.Value(2), AVCLevelsEnum)
+                End If
+            Next
             Me._reporter.be(LookupStrings.ci(79505379))
             ' The dump is deleted only after all bytes have been written back.
             File.Delete(Me._dumpPath)
