@@ -21,7 +21,7 @@ Public Class FileSettingsProviderTests
 
     <Fact>
     Public Sub FileNeedsItsHeaderAndSkipsCommentsBlankLinesAndLinesWithNoEqualsAndSplitsAtTheFirstEquals()
-        File.WriteAllLines(SettingsFile, {ResourceStrings.GetTextResourceA(), "; Filename=comment", "", "Filename=/videos/a", "b.mp4", "Filename=/videos/a=b.mp4"})
+        File.WriteAllLines(SettingsFile, {ResourceStrings.GetSettingsFileHeader(), "; Filename=comment", "", "Filename=/videos/a", "b.mp4", "Filename=/videos/a=b.mp4"})
         Assert.Equal("/videos/a=b.mp4", Values(New FileSettingsProvider(), "Filename", Nothing)("Filename").PropertyValue)
         File.WriteAllLines(SettingsFile, {"another header", "Filename=/videos/a.mp4"})
         Assert.Equal("none", Values(New FileSettingsProvider(), "Filename", Nothing)("Filename").PropertyValue)

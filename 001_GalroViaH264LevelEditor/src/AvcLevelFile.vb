@@ -274,7 +274,7 @@ Public NotInheritable Class AvcLevelFile
     Dim attributes As FileAttributes : attributes = IO.File.GetAttributes(Me.m_filePath)
     ' Asks again until the read-only flag is cleared or the user answers No.
     While (attributes And FileAttributes.ReadOnly) = FileAttributes.ReadOnly
-      If MessageBox.Show(ResourceStrings.GetTextResourceB(), My.Resources.bCisElementList_ApplyPatchedFile_Question, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
+      If MessageBox.Show(ResourceStrings.GetReadOnlyQuestion(), My.Resources.bCisElementList_ApplyPatchedFile_Question, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
         IO.File.SetAttributes(Me.m_filePath, attributes And (Not FileAttributes.ReadOnly))
         attributes = IO.File.GetAttributes(Me.m_filePath)
       Else

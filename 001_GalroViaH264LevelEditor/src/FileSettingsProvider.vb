@@ -31,7 +31,7 @@ Friend NotInheritable Class FileSettingsProvider
 
             ' Entries are loaded only when the first line matches the header text. Any other file,
             ' including a newly created empty one, gives all defaults.
-            If SrLine = ResourceStrings.GetTextResourceA() Then
+            If SrLine = ResourceStrings.GetSettingsFileHeader() Then
                 SrLine = SrFile.ReadLine
                 While SrLine IsNot Nothing
                     ' Blank lines, lines starting with ";" and lines with no "=" are skipped.
@@ -99,7 +99,7 @@ Friend NotInheritable Class FileSettingsProvider
         ' The whole file is rewritten, and only when at least one value changed.
         If i > 0 AndAlso ClearedToWrite Then
             Dim SwFile As New IO.StreamWriter(SettingsFile)
-            SwFile.WriteLine(ResourceStrings.GetTextResourceA())
+            SwFile.WriteLine(ResourceStrings.GetSettingsFileHeader())
             For Each entry As KeyValuePair(Of String, String) In SavedSettings
                 ' Empty values are not written, so after a reload they fall back to their
                 ' defaults.

@@ -45,9 +45,9 @@ Friend NotInheritable Class ResourceStrings
     End Sub
 
     '''<summary>
-    '''  Looks up a localized string.
+    '''  Looks up the header line of the settings file.
     '''</summary>
-    Friend Shared Function GetTextResourceA() As String
+    Friend Shared Function GetSettingsFileHeader() As String
         ' FileSettingsProvider expects this text as the first line of the settings file and writes
         ' it back as that line.
         Return GetResourceManager().GetString("Cope", resourceCulture)
@@ -63,16 +63,16 @@ Friend NotInheritable Class ResourceStrings
     End Function
 
     '''<summary>
-    '''  Looks up a localized string describing the program.
+    '''  Looks up the question asked before a read-only file is made writable.
     '''</summary>
-    Friend Shared Function GetTextResourceB() As String
+    Friend Shared Function GetReadOnlyQuestion() As String
         Return GetResourceManager().GetString("Description", resourceCulture)
     End Function
 
     '''<summary>
-    '''  Looks up a localized string similar to H264-level.
+    '''  Looks up the web site's address.
     '''</summary>
-    Friend Shared Function GetTextResourceC() As String
+    Friend Shared Function GetWebSiteUrl() As String
         Return GetResourceManager().GetString("WebSiteUrl", resourceCulture)
     End Function
 End Class
