@@ -58,8 +58,8 @@ Public NotInheritable Class AvcLevelFile
         Dim i As Integer
         Dim profiles() As Byte, matchingProfileFound As Boolean, chkProfile As AVCProfilesEnum
         For i = 0 To endIndex
-          ' The constraint byte acts as a cheap filter before the profile pairs are compared.
-          If Array.IndexOf(Of Byte)(AvcProfileTable._constraintBytes, bytesBuffer(i)) >= 0 Then
+          ' The header byte acts as a cheap filter before the profile pairs are compared.
+          If Array.IndexOf(Of Byte)(AvcProfileTable._spsNalHeader, bytesBuffer(i)) >= 0 Then
             For Each chkProfile In [Enum].GetValues(GetType(AVCProfilesEnum))
               If chkProfile <> AVCProfilesEnum.Unknown Then
                 matchingProfileFound = False

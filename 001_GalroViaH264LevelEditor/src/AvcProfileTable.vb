@@ -1,7 +1,7 @@
 ''' <summary>Static class containing all AVC profiles informations.</summary>
 Friend NotInheritable Class AvcProfileTable
 
-    Public Shared ReadOnly _constraintBytes As Byte() = {&H67, &H27, &H1}
+    Public Shared ReadOnly _spsNalHeader As Byte() = {&H67, &H27, &H1}
 
     ''' <summary>
     ''' Each profile maps to a list of two-byte entries. Baseline and main have two entries,

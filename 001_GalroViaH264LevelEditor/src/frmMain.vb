@@ -181,7 +181,7 @@ Public Class frmMain
                 For k As Integer = 0 To readLength - 1 - 3
 
                     ' Se il valore non corrisponde a uno dei primi 2 realtivi ai primi livelli inutile continuare
-                    If Array.IndexOf(AvcProfileTable._constraintBytes, readBuffer(k)) >= 0 Then
+                    If Array.IndexOf(AvcProfileTable._spsNalHeader, readBuffer(k)) >= 0 Then
 
                         ' Controlla il valore del livello e profilo
                         For Each avcProfile As AVCProfilesEnum In [Enum].GetValues(GetType(AVCProfilesEnum))
