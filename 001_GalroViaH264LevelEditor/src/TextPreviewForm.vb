@@ -2,9 +2,9 @@ Partial Friend NotInheritable Class TextPreviewForm
     Inherits System.Windows.Forms.Form
 
   ''' <summary>
-  ''' Used only for printing. Its height sets the line metrics in PrintPage.
+  ''' Used only for printing.
   ''' </summary>
-  Private ps As System.Drawing.Font = New System.Drawing.Font("Arial", 10.0!)
+  Private printFont As System.Drawing.Font = New System.Drawing.Font("Arial", 10.0!)
 
   Public Function GetMessage() As String
     Return Me.MessageTextBox.Text
@@ -32,7 +32,6 @@ Partial Friend NotInheritable Class TextPreviewForm
     ' DefaultPageSettings is changed in place, so these settings stay for later prints. The
     ' margins are in hundredths of an inch, so 40 is 0.4 inch.
     pageSettings.Landscape = True : pageSettings.Margins.Top = 40 : pageSettings.Margins.Bottom = 40 : pageSettings.Margins.Left = 40 : pageSettings.Margins.Right = 40
-    pageSettings = Nothing
 
     Me.PrintPreview.ShowDialog()
   End Sub
@@ -42,13 +41,11 @@ Partial Friend NotInheritable Class TextPreviewForm
   ''' page.
   ''' </summary>
   Private Sub PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
-    Dim substring As Integer
-    Dim nLines As Single = 0, nLinesPerPage As Single = 0, ycoord As Single = 0, xcoord As Single = 0, nlinecount As Integer = 0
+    Dim ycoord As Single = 0, xcoord As Single = 0
     xcoord = e.MarginBounds.Left : ycoord = e.MarginBounds.Top
-    nLinesPerPage = e.MarginBounds.Height / ps.GetHeight(e.Graphics)
 
     If MessageTextBox.Text <> String.Empty Then
-      nLines = ycoord : e.Graphics.DrawString(MessageTextBox.Text, ps, Brushes.Black, xcoord, nLines, New StringFormat())
+      e.Graphics.DrawString(MessageTextBox.Text, printFont, Brushes.Black, xcoord, ycoord, New StringFormat())
     End If
     e.HasMorePages = False
   End Sub

@@ -167,7 +167,6 @@ Public Class frmMain
             Using rf As New FileStream(FileSelectorLabel1.Filename, FileMode.Open, FileAccess.Read, FileShare.Read)
 
                 ' Alloca lo spazio
-                Dim totalLength As Int64 = rf.Length
                 Dim readLength As Integer
                 ' At most the first 20000 bytes are searched, so CInt cannot overflow. An empty
                 ' file gives an empty buffer, no match, and the load error in the log.
@@ -371,17 +370,13 @@ Public Class frmMain
     Private Sub cmdHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdHelp.Click
 
         ' Mostra il file di aiuto
-        Dim x As Process = System.Diagnostics.Process.Start( _
-                    String.Format(My.Resources.MSDNSiteUrl, "McsEngl.Multimedia", "H.264", My.Application.Info.Version.ToString(3)) _
-                    )
+        Process.Start(String.Format(My.Resources.MSDNSiteUrl, "McsEngl.Multimedia", "H.264", My.Application.Info.Version.ToString(3)))
 
     End Sub
 
     Private Sub cmdDonate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDonate.Click
 
-        Dim x As Process = System.Diagnostics.Process.Start(
-                    My.Resources.GalroViaPaypalSite
-                    )
+        Process.Start(My.Resources.GalroViaPaypalSite)
 
     End Sub
 
