@@ -209,7 +209,7 @@ Public NotInheritable Class AvcLevelFile
   End Function
 
   Public Function RestoreFromExport(ByVal keepTS As Boolean) As Boolean
-    Dim vTZ As Date, fileStream As IO.FileStream, keyValuePair As KeyValuePair(Of Long, Byte())
+    Dim vDT As Date, fileStream As IO.FileStream, keyValuePair As KeyValuePair(Of Long, Byte())
 
     Try
       If Not Me.ExportExists() Then
@@ -246,14 +246,14 @@ Public NotInheritable Class AvcLevelFile
         End While
       End Using
 
-      vTZ = IO.File.GetLastWriteTime(Me.m_filePath)
+      vDT = IO.File.GetLastWriteTime(Me.m_filePath)
       fileStream = New IO.FileStream(Me.m_filePath, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.None)
       Using fileStream
         For Each keyValuePair In dic
           fileStream.Position = keyValuePair.Key : fileStream.Write(keyValuePair.Value, 0, keyValuePair.Value.Length)
         Next : fileStream.Close()
       End Using
-      If keepTS Then IO.File.SetLastWriteTime(Me.m_filePath, vTZ)
+      If keepTS Then IO.File.SetLastWriteTime(Me.m_filePath, vDT)
       ' Entries at the restored offsets take the restored bytes, and the detected level their level.
       For Each keyValuePair In dic
         If Me.m_dicOffsets.ContainsKey(keyValuePair.Key) AndAlso keyValuePair.Value.Length = 3 Then Me.m_dicOffsets(keyValuePair.Key) = keyValuePair.Value : Me.m_level = CType(keyValuePair.Value(2), AVCLevelsEnum)

@@ -46,7 +46,7 @@ Partial Class FileSelectorLabel
         Me.cmdSelect.Text = "...."
         Me.cmdSelect.UseVisualStyleBackColor = True
         '
-        'FilePathBox
+        'FileSelectorLabel
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -54,7 +54,7 @@ Partial Class FileSelectorLabel
         Me.Controls.Add(Me.cmdSelect)
         Me.MaximumSize = New System.Drawing.Size(10000, 80)
         Me.MinimumSize = New System.Drawing.Size(100, 20)
-        Me.Name = "FilePathBox"
+        Me.Name = "FileSelectorLabel"
         Me.Size = New System.Drawing.Size(264, 20)
         Me.ResumeLayout(False)
 

@@ -43,8 +43,7 @@ Friend NotInheritable Class Bootstrapper
 
     Public Shared Function GetCallingAssemblyName() As AssemblyName
         ' Gives the caller's assembly, not necessarily this one.
-        Dim thisAssembly As Assembly = Assembly.GetCallingAssembly()
-        Return thisAssembly.GetName()
+        Return Assembly.GetCallingAssembly().GetName()
     End Function
 
 #End Region
