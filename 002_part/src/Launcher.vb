@@ -24,13 +24,13 @@ Module Launcher
     Friend Const s_parmLogFile As String = "-log"
     Friend Const s_parmAction As String = "-action"
     Friend Const s_parmFileSpec As String = "-file"
-    Friend Const s_parmCurrent As String = "-level"
-    Friend Const s_parmDefault As String = "-entries"
-    Friend Const s_parmResolution As String = "-scanmb"
-    Friend ReadOnly s_parmsHeader As String() = {s_parmLogFile, s_parmAction, s_parmFileSpec, s_parmCurrent, s_parmDefault, s_parmResolution}
+    Friend Const s_parmLevel As String = "-level"
+    Friend Const s_parmEntries As String = "-entries"
+    Friend Const s_parmScanMB As String = "-scanmb"
+    Friend ReadOnly s_parmsKnown As String() = {s_parmLogFile, s_parmAction, s_parmFileSpec, s_parmLevel, s_parmEntries, s_parmScanMB}
     ' Defaults: entries to change (1 to 10) and megabytes to scan (1 to 100).
-    Friend Const c_dfltLevel As String = "1"
-    Friend Const c_dfltResln As String = "10"
+    Friend Const c_dfltEntries As String = "1"
+    Friend Const c_dfltScanMB As String = "10"
 
     <STAThread>
     Public Function Main() As Integer
@@ -52,13 +52,13 @@ Module Launcher
         End If
 
         ' The log configuration is applied before the banner so the banner is written under it.
-        Dim lc = Settings.GetValue(Of String)(s_parmLogFile, String.Empty, True)
-        If Not String.IsNullOrEmpty(lc) Then Log.SetActiveConfig(lc)
+        Dim logFile = Settings.GetValue(Of String)(s_parmLogFile, String.Empty, True)
+        If Not String.IsNullOrEmpty(logFile) Then Log.SetLogFile(logFile)
 
         WriteBanner()
 
         'bad (unknown) parms
-        Dim badParmList = Settings.ExcludeKeys(s_parmsHeader)
+        Dim badParmList = Settings.ExcludeKeys(s_parmsKnown)
         If badParmList.Length > 0 Then
             LogError("Unknown command " & String.Join(", ", badParmList))
             LogSupportedLevels()
@@ -68,14 +68,14 @@ Module Launcher
 
         'verify action
         Dim sa = Settings.GetValue(Of String)(s_parmAction, String.Empty, True)
-        Dim a As ActionEnum
+        Dim action As ActionEnum
         If String.IsNullOrEmpty(sa) Then
             LogError("Missing required action")
             Return ExitCode.MissingParms
         Else
             Try
                 ' Parsing is case-sensitive against the ActionEnum member names.
-                a = [Enum].Parse(GetType(ActionEnum), sa)
+                action = [Enum].Parse(GetType(ActionEnum), sa)
             Catch ex As Exception
                 LogError("Invalid action {0}", sa)
                 LogSupportedLevels()
@@ -109,66 +109,65 @@ Module Launcher
         End If
 
         ' A file name without wildcards matches just that one file.
-        Dim l = IO.Directory.GetFiles(p, fn)
-        If l.Length = 0 Then
+        Dim files = IO.Directory.GetFiles(p, fn)
+        If files.Length = 0 Then
             'nop, no files found
             LogError("No files matched name {0}", fs)
             Return ExitCode.NoMatch
         End If
 
-        Select Case a
+        Select Case action
             Case ActionEnum.change
-                Return DoChange(l)
+                Return DoChange(files)
 
             ' Every action other than change goes to restore.
             Case Else
-                Return DoRestore(l)
+                Return DoRestore(files)
         End Select
     End Function
 
     Private Function DoChange(files As String()) As ExitCode
-        'verify current level
-        Dim slv = Settings.GetValue(Of String)(s_parmCurrent, String.Empty, True)
-        If String.IsNullOrEmpty(slv) Then
+        'verify level
+        Dim value = Settings.GetValue(Of String)(s_parmLevel, String.Empty, True)
+        If String.IsNullOrEmpty(value) Then
             LogError("Missing required current level")
             Return ExitCode.MissingParms
         End If
 
-        Dim clv As AVCLevelsEnum
+        Dim level As AVCLevelsEnum
         Try
             ' The level is matched by enum name, for example "4.1" becomes "H41".
-            Dim bv As Byte = [Enum].Parse(GetType(AVCLevelsEnum), "H" & slv.Replace(".", String.Empty))
-            clv = CType(bv, AVCLevelsEnum)
+            level = [Enum].Parse(GetType(AVCLevelsEnum), "H" & value.Replace(".", String.Empty))
         Catch ex As Exception
-            LogError("Invalid current level {0}", slv)
+            LogError("Invalid current level {0}", value)
             LogSupportedLevels()
 
             Return ExitCode.BadParms
         End Try
 
-        'verify default level
-        slv = Settings.GetValue(Of String)(s_parmDefault, c_dfltLevel, True)
-        Dim lv As Integer
-        ' The default level must be a whole number from 1 to 10.
-        If Not Integer.TryParse(slv, lv) OrElse _
-           lv < 1 OrElse lv > 10 Then
-            LogError("Invalid default AVC level {0}", slv)
+        'verify entries
+        value = Settings.GetValue(Of String)(s_parmEntries, c_dfltEntries, True)
+        Dim entries As Integer
+        ' The entries must be a whole number from 1 to 10.
+        If Not Integer.TryParse(value, entries) OrElse _
+           entries < 1 OrElse entries > 10 Then
+            LogError("Invalid default AVC level {0}", value)
 
             Return ExitCode.BadParms
         End If
 
-        'verify display resolution
-        slv = Settings.GetValue(Of String)(s_parmResolution, c_dfltResln, True)
-        Dim mbps As Integer
-        If Not Integer.TryParse(slv, mbps) OrElse _
-           mbps < 1 OrElse mbps > 100 Then
-            LogError("Invalid monitor resolution {0}", slv)
+        'verify scan size
+        value = Settings.GetValue(Of String)(s_parmScanMB, c_dfltScanMB, True)
+        Dim scanSize As Integer
+        If Not Integer.TryParse(value, scanSize) OrElse _
+           scanSize < 1 OrElse scanSize > 100 Then
+            LogError("Invalid monitor resolution {0}", value)
 
             Return ExitCode.BadParms
         End If
         ' The value is in megabytes, for example 2 becomes 2,097,152; the upper limit of 100 gives
         ' 104,857,600, which fits in an Integer.
-        mbps *= 1024 * 1024
+        scanSize *= 1024 * 1024
 
         'create editor
         Dim editor As New AvcLevelFile(Log)
@@ -180,7 +179,7 @@ Module Launcher
             Log.LogOutput("")
             Log.LogOutput("*** Licensing {0}", f)
             ' A failing file is counted and skipped, and the loop always goes on to the next file.
-            If Not editor.Open(f, mbps, lv) Then
+            If Not editor.Open(f, scanSize, entries) Then
                 errors += 1
                 Continue For
             End If
@@ -202,7 +201,7 @@ Module Launcher
                 Continue For
             End If
 
-            If Not editor.ChangeLevel(clv, False) Then
+            If Not editor.ChangeLevel(level, False) Then
                 errors += 1
                 Continue For
             End If
@@ -223,44 +222,43 @@ Module Launcher
     End Function
 
     Private Function DoRestore(files As String()) As ExitCode
-        'verify current level
-        Dim slv = Settings.GetValue(Of String)(s_parmCurrent, String.Empty, True)
-        If String.IsNullOrEmpty(slv) Then
+        'verify level
+        Dim value = Settings.GetValue(Of String)(s_parmLevel, String.Empty, True)
+        If String.IsNullOrEmpty(value) Then
             LogError("Missing required current level")
             Return ExitCode.MissingParms
         End If
 
-        Dim clv As AVCLevelsEnum
+        Dim level As AVCLevelsEnum
         Try
-            Dim bv As Byte = [Enum].Parse(GetType(AVCLevelsEnum), "H" & slv.Replace(".", String.Empty))
-            clv = CType(bv, AVCLevelsEnum)
+            level = [Enum].Parse(GetType(AVCLevelsEnum), "H" & value.Replace(".", String.Empty))
         Catch ex As Exception
-            LogError("Invalid current level {0}", slv)
+            LogError("Invalid current level {0}", value)
             LogSupportedLevels()
 
             Return ExitCode.BadParms
         End Try
 
-        'verify default level
-        slv = Settings.GetValue(Of String)(s_parmDefault, c_dfltLevel, True)
-        Dim lv As Integer
-        If Not Integer.TryParse(slv, lv) OrElse _
-           lv < 1 OrElse lv > 10 Then
-            LogError("Invalid default AVC level {0}", slv)
+        'verify entries
+        value = Settings.GetValue(Of String)(s_parmEntries, c_dfltEntries, True)
+        Dim entries As Integer
+        If Not Integer.TryParse(value, entries) OrElse _
+           entries < 1 OrElse entries > 10 Then
+            LogError("Invalid default AVC level {0}", value)
 
             Return ExitCode.BadParms
         End If
 
-        'verify display resolution
-        slv = Settings.GetValue(Of String)(s_parmResolution, c_dfltResln, True)
-        Dim mbps As Integer
-        If Not Integer.TryParse(slv, mbps) OrElse _
-           mbps < 1 OrElse mbps > 100 Then
-            LogError("Invalid monitor resolution {0}", slv)
+        'verify scan size
+        value = Settings.GetValue(Of String)(s_parmScanMB, c_dfltScanMB, True)
+        Dim scanSize As Integer
+        If Not Integer.TryParse(value, scanSize) OrElse _
+           scanSize < 1 OrElse scanSize > 100 Then
+            LogError("Invalid monitor resolution {0}", value)
 
             Return ExitCode.BadParms
         End If
-        mbps *= 1024 * 1024
+        scanSize *= 1024 * 1024
 
         Dim editor As New AvcLevelFile(Log)
         Log.LogOutput("Scanning {0} matched files", files.Length)
@@ -271,7 +269,7 @@ Module Launcher
             Log.LogOutput("")
             Log.LogOutput("*** De-licensing {0}", f)
 
-            If Not editor.Open(f, mbps, lv) Then
+            If Not editor.Open(f, scanSize, entries) Then
                 errors += 1
                 Continue For
             End If
@@ -312,12 +310,10 @@ Module Launcher
 
     Public Sub LogSupportedLevels()
         Dim sb As New StringBuilder
-        ' The enum values must fit in a Byte for this loop.
-        For Each lv As Byte In [Enum].GetValues(GetType(AVCLevelsEnum))
-            Dim l As GalroVia.H264LevelEditor.AVCLevelsEnum = lv
-            If l = GalroVia.H264LevelEditor.AVCLevelsEnum.Unknown Then Continue For
+        For Each level As AVCLevelsEnum In [Enum].GetValues(GetType(AVCLevelsEnum))
+            If level = AVCLevelsEnum.Unknown Then Continue For
 
-            sb.Append(AvcProfileData.FormatLevel(l)).Append("|"c)
+            sb.Append(AvcProfileData.FormatLevel(level)).Append("|"c)
         Next
 
         ' This drops the trailing "|". It needs at least one level besides Unknown, or the length

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The tool's log: each line goes to the console (errors to the error stream) and is kept, so that
-''' Save can write them all to the log file that SetActiveConfig names.
+''' Save can write them all to the log file that SetLogFile names.
 ''' </summary>
 Friend NotInheritable Class Logger
     Implements uFileTracker
@@ -9,7 +9,7 @@ Friend NotInheritable Class Logger
     Private m_logFile As String = String.Empty
 
     ''' <summary>Names the log file that Save writes.</summary>
-    Public Sub SetActiveConfig(ByVal logFile As String)
+    Public Sub SetLogFile(ByVal logFile As String)
         m_logFile = logFile
     End Sub
 
