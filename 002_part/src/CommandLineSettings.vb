@@ -12,7 +12,7 @@ Public NotInheritable Class CommandLineSettings
             Dim last = args.GetLength(0) - 1
             ' Index 0 is the program's own path.
             For i = 1 To last
-                Dim item = args.GetValue(i).ToString
+                Dim item = args(i)
                 ' An argument that does not follow a key is ignored.
                 If Not IsKey(item) Then
                     Continue For
@@ -21,12 +21,12 @@ Public NotInheritable Class CommandLineSettings
                 Dim val As String
                 ' A key that is last, or is followed by another key, gets a Nothing value.
                 If i = last OrElse _
-                   (i < last AndAlso IsKey(Environment.GetCommandLineArgs(i + 1))) Then
+                   (i < last AndAlso IsKey(args(i + 1))) Then
                     val = Nothing
                 Else
                     ' The next argument is taken as this key's value, so the loop skips over it.
                     i += 1
-                    val = args.GetValue(i).ToString
+                    val = args(i)
                 End If
                 'Add it to dictionary
                 ' A repeated key keeps its last value.
@@ -108,20 +108,19 @@ Public NotInheritable Class CommandLineSettings
         'Check if dictionary is case insensitive
         Try
             If m_ci Then
-                Dim keyInsensitive = key.ToLower
-                key = keyInsensitive
+                key = key.ToLower
             End If
 
             'Get or return default value
             If HasKey(key) Then
-                Dim skey = m_dict(key)
+                Dim svalue = m_dict(key)
 
                 ' When asString is True, an empty value is still passed to the converter instead
                 ' of returning defaultValue.
-                If Not skey = String.Empty OrElse _
+                If Not svalue = String.Empty OrElse _
                    asString Then
                     Dim conv = System.ComponentModel.TypeDescriptor.GetConverter(GetType(T))
-                    GetValue = CType(conv.ConvertFromInvariantString(skey), T)
+                    GetValue = CType(conv.ConvertFromInvariantString(svalue), T)
                 Else
                     GetValue = defaultValue
                 End If
