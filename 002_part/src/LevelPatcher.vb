@@ -43,11 +43,11 @@ Friend NotInheritable Class LevelPatcher
             Me._filePath = String.Empty
             Me._dumpPath = String.Empty
             If String.IsNullOrEmpty(filePath) Then
-                Me._reporter.bg(LookupStrings.ci(79504656))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504656))
                 Return False
             End If
             If Not File.Exists(filePath) Then
-                Me._reporter.bg(LookupStrings.ci(79504702), filePath)
+                Me._reporter.ErrorLog(LookupStrings.ci(79504702), filePath)
                 Return False
             End If
             Me._filePath = filePath
@@ -55,7 +55,7 @@ Friend NotInheritable Class LevelPatcher
             Me._dumpPath = filePath & LookupStrings.ci(79504721)
             Return True
         Catch ex As Exception
-            Me._reporter.bh(ex)
+            Me._reporter.LogException(ex)
             Return False
         End Try
     End Function
@@ -66,7 +66,7 @@ Friend NotInheritable Class LevelPatcher
     ''' <returns>true if method has been successfully executed</returns>
     Public Function Scan() As Boolean
         Clear()
-        Me._reporter.be(LookupStrings.ci(79504704), Me._scanLength, Me._maxPatches)
+        Me._reporter.InfoLog(LookupStrings.ci(79504704), Me._scanLength, Me._maxPatches)
         Try
             Dim conflict As Boolean = False
             Using stream As New FileStream(Me._filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
@@ -97,7 +97,7 @@ Friend NotInheritable Class LevelPatcher
                                             ElseIf Me._level <> buffer(i + 3) Then
                                                 conflict = True
                                             End If
-                                            Me._reporter.be(LookupStrings.ci(79504821), i + 3, AvcProfileData.FormatLevel(CType(buffer(i + 3), AVCLevelsEnum)), profile.ToString())
+                                            Me._reporter.InfoLog(LookupStrings.ci(79504821), i + 3, AvcProfileData.FormatLevel(CType(buffer(i + 3), AVCLevelsEnum)), profile.ToString())
                                             ' Keyed by the offset just after the header byte; the
                                             ' 3 bytes are the two constraint bytes and the level.
                                             Me._patches.Add(i + 1, Extract(buffer, i + 1, 3))
@@ -118,9 +118,9 @@ Friend NotInheritable Class LevelPatcher
                     End If
                 Next
                 stream.Close()
-                Me._reporter.be(LookupStrings.ci(79504847))
+                Me._reporter.InfoLog(LookupStrings.ci(79504847))
                 If conflict Then
-                    Me._reporter.bg(LookupStrings.ci(79504870))
+                    Me._reporter.ErrorLog(LookupStrings.ci(79504870))
                     ' Cleared so no partial patch set is left for ApplyLevel after a conflict.
                     Clear()
                     Return False
@@ -128,12 +128,12 @@ Friend NotInheritable Class LevelPatcher
             End Using
             ' Finding nothing still returns True; callers must check GetPatchCount.
             If Me._patches.Count = 0 Then
-                Me._reporter.bg(LookupStrings.ci(79504477))
-                Me._reporter.bg(LookupStrings.ci(79504511))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504477))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504511))
             End If
             Return True
         Catch ex As Exception
-            Me._reporter.bh(ex)
+            Me._reporter.LogException(ex)
             Return False
         End Try
     End Function
@@ -177,7 +177,7 @@ Friend NotInheritable Class LevelPatcher
                 writer.WriteLine(LookupStrings.ci(79504524), entry.Key.ToString(LookupStrings.ci(79504574)), BytesToHex(entry.Value))
             Next
         End Using
-        Me._reporter.be(LookupStrings.ci(79504551), Me._dumpPath)
+        Me._reporter.InfoLog(LookupStrings.ci(79504551), Me._dumpPath)
         Return True
     End Function
 
@@ -189,25 +189,25 @@ Friend NotInheritable Class LevelPatcher
     Public Function ApplyLevel(ByVal level As AVCLevelsEnum) As Boolean
         Try
             If String.IsNullOrEmpty(Me._filePath) Then
-                Me._reporter.bg(LookupStrings.ci(79504582))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504582))
                 Return False
             End If
             If Not File.Exists(Me._filePath) Then
-                Me._reporter.bg(LookupStrings.ci(79504702), Me._filePath)
+                Me._reporter.ErrorLog(LookupStrings.ci(79504702), Me._filePath)
                 Return False
             End If
             If level = AVCLevelsEnum.Unknown Then
-                Me._reporter.bg(LookupStrings.ci(79504614))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504614))
                 Return False
             End If
             ' Asking for the level already detected writes nothing and returns False.
             If Me._level = level Then
-                Me._reporter.bf(LookupStrings.ci(79505156))
+                Me._reporter.WarnLog(LookupStrings.ci(79505156))
                 Return False
             End If
             ' With no header found, nothing would be patched and an empty dump would be written.
             If Me._patches.Count = 0 Then
-                Me._reporter.bg(LookupStrings.ci(79504477))
+                Me._reporter.ErrorLog(LookupStrings.ci(79504477))
                 Return False
             End If
             If Not ClearReadOnly() Then
@@ -216,7 +216,7 @@ Friend NotInheritable Class LevelPatcher
             ' The dump is written from the patches, which keep the original bytes: the new bytes go
             ' to copies.
             If Not WriteDump() Then
-                Me._reporter.be(LookupStrings.ci(79505246))
+                Me._reporter.InfoLog(LookupStrings.ci(79505246))
                 Return False
             End If
             Dim patched As New Dictionary(Of Long, Byte())()
@@ -238,10 +238,10 @@ Friend NotInheritable Class LevelPatcher
                 ' The detected level is updated only after every patch has been written.
                 Me._level = level
             End Using
-            Me._reporter.be(LookupStrings.ci(79505248), AvcProfileData.FormatLevel(level))
+            Me._reporter.InfoLog(LookupStrings.ci(79505248), AvcProfileData.FormatLevel(level))
             Return True
         Catch ex As Exception
-            Me._reporter.bh(ex)
+            Me._reporter.LogException(ex)
             Return False
         End Try
     End Function
@@ -249,11 +249,11 @@ Friend NotInheritable Class LevelPatcher
     Public Function RestoreFromDump() As Boolean
         Try
             If Not DumpExists() Then
-                Me._reporter.bg(LookupStrings.ci(79505288))
+                Me._reporter.ErrorLog(LookupStrings.ci(79505288))
                 Return False
             End If
             If Not ClearReadOnly() Then
-                Me._reporter.bg(LookupStrings.ci(79505372))
+                Me._reporter.ErrorLog(LookupStrings.ci(79505372))
                 Return False
             End If
             Dim patches As New Dictionary(Of Long, Byte())()
@@ -298,13 +298,13 @@ Friend NotInheritable Class LevelPatcher
                     Me._level = CType(current.Value(2), AVCLevelsEnum)
                 End If
             Next
-            Me._reporter.be(LookupStrings.ci(79505379))
+            Me._reporter.InfoLog(LookupStrings.ci(79505379))
             ' The dump is deleted only after all bytes have been written back.
             File.Delete(Me._dumpPath)
-            Me._reporter.be(LookupStrings.ci(79504909))
+            Me._reporter.InfoLog(LookupStrings.ci(79504909))
             Return True
         Catch ex As Exception
-            Me._reporter.bh(ex)
+            Me._reporter.LogException(ex)
             Return False
         End Try
     End Function
@@ -324,7 +324,7 @@ Friend NotInheritable Class LevelPatcher
     End Function
 
     Private Sub ReportInvalidLine(ByVal line As String)
-        Me._reporter.bg(LookupStrings.ci(79504935), LookupStrings.ci(79505032), line)
+        Me._reporter.ErrorLog(LookupStrings.ci(79504935), LookupStrings.ci(79505032), line)
     End Sub
 
     Private Function Extract(ByVal source As Byte(), ByVal offset As Integer, ByVal count As Integer) As Byte()
