@@ -92,8 +92,8 @@ Partial Public NotInheritable Class UpdateChecker
   ''' <summary>
   ''' Délégué utilisé pour déclencher la fin de vérification sur le bon thread.
   ''' </summary>
-  ''' <param name="Foced">Indique si la vérification est forcée.</param>
-  Public Delegate Sub CheckCompletedHandler(Foced As Boolean)
+  ''' <param name="Forced">Indique si la vérification est forcée.</param>
+  Public Delegate Sub CheckCompletedHandler(Forced As Boolean)
 
 #End Region
 
@@ -277,16 +277,16 @@ Partial Public NotInheritable Class UpdateChecker
   ''' <summary>
   ''' Vérification sans thread la présence de mise à jour.
   ''' </summary>
-  ''' <param name="Foced">Forcer la vérification ?</param>
+  ''' <param name="Forced">Forcer la vérification ?</param>
   ''' <returns>
   ''' L'état de la vérification.
   ''' </returns>
-  Public Function PerformCheck(Foced As Boolean) As UpdateStatus
+  Public Function PerformCheck(Forced As Boolean) As UpdateStatus
     Try
-      Dim rstHtml As String = String.Empty
+      Dim response As String = String.Empty
       _lastErrorOccured = String.Empty
 
-      If Not Foced Then
+      If Not Forced Then
         If Not IsCheckEnabled() Then
           ' The event is not raised on this path, so listeners hear nothing while checking is
           ' disabled.
@@ -297,28 +297,28 @@ Partial Public NotInheritable Class UpdateChecker
       ' AndAlso binds tighter than OrElse, so a forced check always downloads, while a scheduled
       ' one downloads only when overdue and no newer version is already recorded. A recorded newer
       ' release suppresses further downloads until it is installed or reset.
-      If Foced OrElse IsCheckOverdue() AndAlso GetLatestVersion() <= _version Then
+      If Forced OrElse IsCheckOverdue() AndAlso GetLatestVersion() <= _version Then
         _validCheck = UpdateStatus.DChecking
         ' Stored values are cleared before downloading, so a failed or partial download cannot
         ' leave a stale version or URL. LastCheck also falls to Date.MinValue, which keeps the
         ' next scheduled check overdue.
         ResetSettings()
-        Dim dlg, nrl As String, wCl As WebClient
-        dlg = String.Format(L.hn(281145894), _URLCheck, _idSoft, _version.ToString)
-        wCl = New WebClient
-        rstHtml = wCl.DownloadString(dlg)
+        Dim requestUrl, key As String, client As WebClient
+        requestUrl = String.Format(L.hn(281145894), _URLCheck, _idSoft, _version.ToString)
+        client = New WebClient
+        response = client.DownloadString(requestUrl)
 
         ' Lines whose key is neither of the two known values are ignored. If a key repeats, the
         ' last match wins.
-        For Each m As Match In Regex.Matches(rstHtml, L.hn(281145862), RegexOptions.Multiline)
+        For Each m As Match In Regex.Matches(response, L.hn(281145862), RegexOptions.Multiline)
           If m.Success Then
             ' The key is lowercased, so its case in the response does not matter.
-            nrl = m.Groups(L.hn(281145954)).Value.ToLower
-            If nrl = L.hn(281145976) Then
+            key = m.Groups(L.hn(281145954)).Value.ToLower
+            If key = L.hn(281145976) Then
               ' A malformed version string throws and lands in the general Catch, marking the
               ' check invalid.
               SetLatestVersion(New Version(m.Groups(L.hn(281145926)).Value))
-            ElseIf nrl = L.hn(281145946) Then
+            ElseIf key = L.hn(281145946) Then
               SetLatestVersionUrl(m.Groups(L.hn(281145926)).Value)
             End If
           End If
@@ -334,7 +334,7 @@ Partial Public NotInheritable Class UpdateChecker
         _validCheck = UpdateStatus.DValidVersionFound
       Else
         _validCheck = UpdateStatus.DInvalidVersionFound
-        _lastErrorOccured = L.hn(281146044) & rstHtml
+        _lastErrorOccured = L.hn(281146044) & response
         ' New Date(0) equals Date.MinValue, so the next enabled scheduled check is overdue at
         ' once.
         SetLastCheck(New Date(0))
@@ -348,7 +348,7 @@ Partial Public NotInheritable Class UpdateChecker
       _validCheck = UpdateStatus.DInvalidVersionFound
       Trace.WriteException(ex)
     End Try
-    OnUpdateChecked(Foced)
+    OnUpdateChecked(Forced)
     Return _validCheck
   End Function
 
@@ -382,16 +382,16 @@ Partial Public NotInheritable Class UpdateChecker
   ''' <summary>
   ''' Déclenche l'event de fin de vérification.
   ''' </summary>
-  ''' <param name="Foced">Indique de la vérification est une vérification forcée ou non.</param>
-  Protected Sub OnUpdateChecked(Foced As Boolean)
+  ''' <param name="Forced">Indique de la vérification est une vérification forcée ou non.</param>
+  Protected Sub OnUpdateChecked(Forced As Boolean)
     ' ISynchronizeInvoke.Invoke is synchronous: the worker thread waits until the handlers finish
     ' on the owner's thread. The re-entered call then sees InvokeRequired false and raises the
     ' event there.
     If _invoke IsNot Nothing AndAlso _invoke.InvokeRequired Then
       Dim d As New CheckCompletedHandler(AddressOf OnUpdateChecked)
-      _invoke.Invoke(d, New Object() {Foced})
+      _invoke.Invoke(d, New Object() {Forced})
     Else
-      _updateChecked?.Invoke(Me, New UpdateCheckedEventArgs(Foced))
+      _updateChecked?.Invoke(Me, New UpdateCheckedEventArgs(Forced))
     End If
   End Sub
 
