@@ -320,7 +320,7 @@ Module Launcher
         ' would go below zero.
         sb.Length -= 1
 
-        LogInfo(ResourceStrings.GetLevelListTitle(), _
+        LogInfo(ResourceStrings.GetUsage(), _
                 vbNewLine, _
                 vbNewLine, _
                 sb)

@@ -313,7 +313,7 @@ Friend NotInheritable Class LevelPatcher
         Dim attributes As FileAttributes = File.GetAttributes(Me._filePath)
         ' Repeats until the attribute is gone or the user answers No.
         While (attributes And FileAttributes.[ReadOnly]) = FileAttributes.[ReadOnly]
-            If MsgBox(ResourceStrings.GetHeading(), CType(MsgBoxStyle.YesNo + MsgBoxStyle.Question, MsgBoxStyle), Nothing) = MsgBoxResult.Yes Then
+            If MsgBox(ResourceStrings.GetReadOnlyQuestion(), CType(MsgBoxStyle.YesNo + MsgBoxStyle.Question, MsgBoxStyle), Nothing) = MsgBoxResult.Yes Then
                 File.SetAttributes(Me._filePath, attributes And Not FileAttributes.[ReadOnly])
                 attributes = File.GetAttributes(Me._filePath)
             Else

@@ -37,11 +37,11 @@ Friend Module ResourceStrings
         Return GetResourceManager().GetString("UsageBanner", resourceCulture)
     End Function
 
-    Friend Function GetHeading() As String
+    Friend Function GetReadOnlyQuestion() As String
         Return GetResourceManager().GetString("", resourceCulture)
     End Function
 
-    Friend Function GetLevelListTitle() As String
+    Friend Function GetUsage() As String
         Return GetResourceManager().GetString("Usage", resourceCulture)
     End Function
 End Module
