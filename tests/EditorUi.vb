@@ -66,11 +66,21 @@ Friend NotInheritable Class EditorUi
         Main.BeginInvoke(stepToRun)
     End Sub
 
-    ''' <summary>Drops a file on the file name, as a user would; does not wait.</summary>
+    ''' <summary>
+    ''' Drops a file on the file name, as a user would; waits until the drop is handled or has opened
+    ''' a box, so that the next step sees what the drop did.
+    ''' </summary>
     Public Sub Drop(ByVal file As String)
         Dim label As Label = Main.FileSelectorLabel1.lblFilename
         Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
-        Post(Sub() GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(label, New Object() {args}))
+        Dim handled As IAsyncResult = Main.BeginInvoke(New Action(Sub() GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(label, New Object() {args})))
+        WaitUntil(Function()
+                      Try
+                          Return handled.IsCompleted OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f IsNot Main AndAlso f.Visible)
+                      Catch ex As InvalidOperationException
+                          Return False
+                      End Try
+                  End Function)
     End Sub
 
     Public Function Log() As String()
