@@ -41,11 +41,10 @@ Public NotInheritable Class AvcLevelFile
 
     Try
       Dim levelChanged As Boolean = False
-      Dim fileStream As FileStream, fileLen As Int64
+      Dim fileStream As FileStream
       Dim bufferSize As Integer, bytesRead As Integer, bytesBuffer() As Byte, endIndex As Integer
       fileStream = New FileStream(Me.m_filePath, FileMode.Open, FileAccess.Read, FileShare.Read)
       Using fileStream
-        fileLen = fileStream.Length
         ' Only the first m_fileSize bytes are scanned. CInt throws above Int32.MaxValue, which is
         ' logged and returns False.
         bufferSize = CInt(Math.Min(Me.m_fileSize, fileStream.Length))
