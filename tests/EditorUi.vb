@@ -74,13 +74,8 @@ Friend NotInheritable Class EditorUi
         Dim label As Label = Main.FileSelectorLabel1.lblFilename
         Dim args As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
         Dim handled As IAsyncResult = Main.BeginInvoke(New Action(Sub() GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(label, New Object() {args})))
-        WaitUntil(Function()
-                      Try
-                          Return handled.IsCompleted OrElse Application.OpenForms.Cast(Of Form)().Any(Function(f) f IsNot Main AndAlso f.Visible)
-                      Catch ex As InvalidOperationException
-                          Return False
-                      End Try
-                  End Function)
+        ' Once the drop is handled any window will do; before, only a box opened by it.
+        WaitFor(Of Form)(Function(f) handled.IsCompleted OrElse f IsNot Main)
     End Sub
 
     Public Function Log() As String()
